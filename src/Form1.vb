@@ -85,7 +85,7 @@ Public Class Form1
 
         Try
             btnUpdate.Enabled = False
-            Dim fileurl As String = "https://update-host.example/update/cfaupdate.txt"
+            Dim fileurl As String = ConfigurationManager.AppSettings("UpdateUrl") & "cfaupdate.txt"
 
             Using client = New WebClient
                 AddHandler client.DownloadProgressChanged, AddressOf WebClient_DownloadProgressChanged
@@ -117,7 +117,7 @@ Public Class Form1
             progbar.Text = "Busy"
             Try
                 btnUpdate.Visible = False
-                Dim fileurl As String = "https://update-host.example/update/CFAUpdate.zip"
+                Dim fileurl As String = ConfigurationManager.AppSettings("UpdateUrl") & "CFAUpdate.zip"
 
                 Using client = New WebClient
                     ' Subscribe to events
