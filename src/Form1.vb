@@ -68,7 +68,7 @@ Public Class Form1
 
         ' Clear Temp folder
         Dim tmplist As New List(Of String)
-        Dim strTempFiles As [String]() = System.IO.Directory.GetFiles(Path.Combine(Application.StartupPath, "temp"), "*.*")
+        Dim strTempFiles As [String]() = System.IO.Directory.GetFiles(Path.Combine(Application.StartupPath, "temp"), "*.*", SearchOption.AllDirectories)
         For i = 0 To strTempFiles.Length - 1
             Dim currentFile As [String] = strTempFiles(i)
             tmplist.Add(currentFile)
