@@ -21,7 +21,7 @@ Public Class Form1
             progbar.Text = "Ready"
             progbar.SuperscriptText = ""
             progbar.Value = 0
-            btnUpdate.Enabled = True
+            btnUpdate.Enabled = readlist
         End If
     End Sub
 
