@@ -181,6 +181,7 @@ Public Class Form1
                     End If
                 Else
                     txtInfo.Text = "ConnectFEA was not able to update!"
+                    btnUpdate.Visible = True
                 End If
 
             End Try
