@@ -67,13 +67,8 @@ Public Class Form1
     Private Async Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' Clear Temp folder
-        Dim tmplist As New List(Of String)
-        Dim strTempFiles As [String]() = System.IO.Directory.GetFiles(Path.Combine(Application.StartupPath, "temp"), "*.*", SearchOption.AllDirectories)
-        For i = 0 To strTempFiles.Length - 1
-            Dim currentFile As [String] = strTempFiles(i)
-            tmplist.Add(currentFile)
-        Next
-        For Each strFile As [String] In tmplist
+        Dim strTempFiles As String() = Directory.GetFiles(Path.Combine(Application.StartupPath, "temp"), "*.*", SearchOption.AllDirectories)
+        For Each strFile As String In strTempFiles
             My.Computer.FileSystem.DeleteFile(strFile)
         Next
 
