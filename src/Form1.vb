@@ -133,9 +133,9 @@ Public Class Form1
 
                     ZipFile.ExtractToDirectory(strZipPath, strTempPath)
 
-                    Dim dictLines = File.ReadAllLines(strInfoPath)
+                    Dim strLines = File.ReadAllLines(strInfoPath)
                     Dim blnReadList As Boolean = False
-                    For Each strLine As String In dictLines
+                    For Each strLine As String In strLines
                         If strLine = "--List--" Then
                             blnReadList = True
                         Else
