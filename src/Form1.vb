@@ -48,7 +48,7 @@ Public Class Form1
                     strNewVer = sr.ReadLine()
                     strNewVer = sr.ReadLine()
                 End Using
-                Dim vercurrent = System.IO.File.ReadAllText(Application.StartupPath & "\cfa.txt")
+                Dim vercurrent = File.ReadAllText(Application.StartupPath & "\cfa.txt")
                 txtInfo.Text = "Latest Version: " & strNewVer & vbCrLf & "Installed Version: " & vercurrent & vbCrLf
                 txtInfo.Text += vbCrLf & "Locations: " & vbCrLf & vbCrLf & "ConnectFEA Install Path: " & strAppData & vbCrLf
                 readlist = True
@@ -170,7 +170,7 @@ Public Class Form1
                         MsgBox("Some issues prevented the update from completing successfully. Please refer to the output window for specific details.", MsgBoxStyle.Critical, "ConnectFEA Update")
                         progbar.Visible = False
                     Else
-                        System.IO.File.WriteAllText(Application.StartupPath & "\cfa.txt", strNewVer)
+                        File.WriteAllText(Application.StartupPath & "\cfa.txt", strNewVer)
                         txtInfo.Text += vbCrLf & "ConnectFEA is now up to date!"
                         btnUpdate.Text = "Close and Restart ConnectFEA"
                     End If
